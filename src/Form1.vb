@@ -44,8 +44,7 @@ Public Class Form1
         For Each file As System.IO.FileInfo In TempZipPath.GetFiles("*.zip")
             OldFilePath = file.FullName
         Next
-        Dim TypeShell As Type = Type.GetTypeFromCLSID(New Guid("13709620-C279-11CE-A49E-444553540000"))
-        Dim ShellTempFolder As Shell32.Shell = DirectCast(Activator.CreateInstance(TypeShell), Shell32.Shell)
+        Dim ShellTempFolder As Shell32.Shell = DirectCast(CreateObject("Shell.Application"), Shell32.Shell)
         System.IO.Directory.CreateDirectory(FolderPath & "TEMP")
         Dim ShellFolderTemp As Shell32.Folder = ShellTempFolder.NameSpace(FolderPath & "TEMP")
         Dim ShellTempSource As Shell32.Folder = ShellTempFolder.NameSpace(OldFilePath)
@@ -80,8 +79,7 @@ Public Class Form1
         ' The archive was deleted above, so this recreates a file at that path before NameSpace
         ' reopens it as the copy target.
         Microsoft.VisualBasic.FileIO.FileSystem.WriteAllBytes(OldFilePath, bArray, False)
-        Dim TypeShellSource As Type = Type.GetTypeFromCLSID(New Guid("13709620-C279-11CE-A49E-444553540000"))
-        Dim shellSource As Shell32.Shell = DirectCast(Activator.CreateInstance(TypeShellSource), Shell32.Shell)
+        Dim shellSource As Shell32.Shell = DirectCast(CreateObject("Shell.Application"), Shell32.Shell)
         Dim shellFolderSource As Shell32.Folder = ShellTempFolder.NameSpace(FolderPath & "TEMP")
         Dim ShellTargetSource As Shell32.Folder = ShellTempFolder.NameSpace(OldFilePath)
         ShellTargetSource.CopyHere(shellFolderSource.Items, 4)
