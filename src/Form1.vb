@@ -28,7 +28,8 @@ Public Class Form1
         End If
         System.IO.Directory.CreateDirectory(Path & "\build\libs")
         Dim proc = New Process()
-        proc.StartInfo.FileName = Path & "\Compil.bat"
+        proc.StartInfo.FileName = "cmd.exe"
+        proc.StartInfo.Arguments = "/c """ & Path & "\Compil.bat"""
         proc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
         proc.Start()
         proc.WaitForExit()
