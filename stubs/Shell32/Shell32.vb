@@ -17,14 +17,15 @@ Public Class Folder
         Me.Location = location
     End Sub
 
-    Public Function Items() As FolderItems
-        Return New FolderItems(Location)
+    ''' <summary>The folder's items, which CopyHere reads through the folder itself.</summary>
+    Public Function Items() As Folder
+        Return Me
     End Function
 
     ''' <summary>A zip's items copied into a directory are extracted there, sub-folders kept; a
     ''' directory's items copied into a zip are added under their relative path. The options
     ''' (4: no progress window) have no effect here.</summary>
-    Public Sub CopyHere(items As FolderItems, Optional options As Object = Nothing)
+    Public Sub CopyHere(items As Folder, Optional options As Object = Nothing)
         If Directory.Exists(Location) Then
             ZipFile.ExtractToDirectory(items.Location, Location)
             Return
@@ -34,13 +35,5 @@ Public Class Folder
                 zip.CreateEntryFromFile(file, file.Substring(items.Location.Length + 1).Replace("\"c, "/"c))
             Next
         End Using
-    End Sub
-End Class
-
-Public Class FolderItems
-    Friend ReadOnly Location As String
-
-    Friend Sub New(location As String)
-        Me.Location = location
     End Sub
 End Class
