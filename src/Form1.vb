@@ -33,6 +33,11 @@ Public Class Form1
         proc.StartInfo.WindowStyle = ProcessWindowStyle.Normal
         proc.Start()
         proc.WaitForExit()
+        If proc.ExitCode <> 0 Then
+            System.IO.File.Delete(CompilPath)
+            MsgBox("La compilation a échoué (code " & proc.ExitCode & ")", MsgBoxStyle.Critical)
+            Environment.Exit(proc.ExitCode)
+        End If
         proc.Close()
         FolderPath = Path & "\build\libs\"
         Dim TempOldFilePath As New System.IO.DirectoryInfo(Path & "\build\libs\")
@@ -84,6 +89,10 @@ Public Class Form1
         Dim shellFolderSource As Shell32.Folder = ShellTempFolder.NameSpace(FolderPath & "TEMP")
         Dim ShellTargetSource As Shell32.Folder = ShellTempFolder.NameSpace(OldFilePath)
         ShellTargetSource.CopyHere(shellFolderSource.Items, 4)
+        ' The shell fills the zip in the background, so wait until it holds every item of TEMP.
+        Do While ShellTargetSource.Items().Count < shellFolderSource.Items().Count
+            Threading.Thread.Sleep(100)
+        Loop
         Dim TempNewZipPath As New System.IO.DirectoryInfo(Path & "\build\libs\")
         For Each file As System.IO.FileInfo In TempNewZipPath.GetFiles("*.zip")
             NewFilePath = file.FullName
@@ -91,7 +100,7 @@ Public Class Form1
         MsgBox("Rajout du dossier assets fini", MsgBoxStyle.Exclamation)
         System.IO.File.Move(NewFilePath, System.IO.Path.ChangeExtension(NewFilePath, ".jar"))
         ' The cleanup in Button1_Click ends the application, so nothing after this call runs.
-        Button1.PerformClick()
+        Button1_Click(Button1, EventArgs.Empty)
     End Sub
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         System.IO.Directory.Delete(FolderPath & "TEMP", True)

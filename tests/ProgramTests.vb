@@ -47,6 +47,15 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub StopsWithTheBuildsExitCodeAndRemovesCompilBatWhenTheBuildFails()
+        Dim exitCode As Integer
+        Dim folder = RunInExampleMod(Sub(modFolder) File.WriteAllText(Path.Combine(modFolder, "src/main/java/Broken.java"), "class Broken {"), exitCode)
+        Assert.Equal(1, exitCode)
+        Assert.False(File.Exists(Path.Combine(folder, "Compil.bat")))
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
     Public Sub DeliversTheJarIntoTheModFolderAndCleansUp()
         Dim exitCode As Integer
         Dim folder = RunInExampleMod(Sub(modFolder) File.WriteAllText(Path.Combine(modFolder, "examplemod-1.0.jar"), "older"), exitCode)

@@ -22,17 +22,28 @@ Public Class Folder
         Return Me
     End Function
 
+    ''' <summary>How many files and sub-folders the folder holds at its top level.</summary>
+    Public ReadOnly Property Count As Integer
+        Get
+            If Directory.Exists(Location) Then Return Directory.GetFileSystemEntries(Location).Length
+            Using zip = ZipFile.OpenRead(Location)
+                Return zip.Entries.Select(Function(entry) entry.FullName.Split("/"c)(0)).Distinct().Count()
+            End Using
+        End Get
+    End Property
+
     ''' <summary>A zip's items copied into a directory are extracted there, sub-folders kept; a
-    ''' directory's items copied into a zip are added under their relative path. The options
-    ''' (4: no progress window) have no effect here.</summary>
+    ''' directory's files and sub-folders copied into a zip are added under their relative path. The
+    ''' options (4: no progress window) have no effect here.</summary>
     Public Sub CopyHere(items As Folder, Optional options As Object = Nothing)
         If Directory.Exists(Location) Then
             ZipFile.ExtractToDirectory(items.Location, Location)
             Return
         End If
         Using zip = ZipFile.Open(Location, ZipArchiveMode.Update)
-            For Each file In Directory.GetFiles(items.Location, "*", SearchOption.AllDirectories)
-                zip.CreateEntryFromFile(file, file.Substring(items.Location.Length + 1).Replace("\"c, "/"c))
+            For Each item In Directory.GetFileSystemEntries(items.Location, "*", SearchOption.AllDirectories)
+                Dim name = item.Substring(items.Location.Length + 1).Replace("\"c, "/"c)
+                If Directory.Exists(item) Then zip.CreateEntry(name & "/") Else zip.CreateEntryFromFile(item, name)
             Next
         End Using
     End Sub
