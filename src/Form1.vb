@@ -85,7 +85,6 @@ Public Class Form1
         ' The archive was deleted above, so this recreates a file at that path before NameSpace
         ' reopens it as the copy target.
         Microsoft.VisualBasic.FileIO.FileSystem.WriteAllBytes(OldFilePath, bArray, False)
-        Dim shellSource As Shell32.Shell = DirectCast(CreateObject("Shell.Application"), Shell32.Shell)
         Dim shellFolderSource As Shell32.Folder = ShellTempFolder.NameSpace(FolderPath & "TEMP")
         Dim ShellTargetSource As Shell32.Folder = ShellTempFolder.NameSpace(OldFilePath)
         ShellTargetSource.CopyHere(shellFolderSource.Items, 4)
