@@ -50,10 +50,10 @@ Public Class Form1
         For Each file As System.IO.FileInfo In TempZipPath.GetFiles("*.zip")
             OldFilePath = file.FullName
         Next
-        Dim ShellTempFolder As Shell32.Shell = DirectCast(CreateObject("Shell.Application"), Shell32.Shell)
+        Dim ShellApplication As Shell32.Shell = DirectCast(CreateObject("Shell.Application"), Shell32.Shell)
         System.IO.Directory.CreateDirectory(FolderPath & "TEMP")
-        Dim ShellFolderTemp As Shell32.Folder = ShellTempFolder.NameSpace(FolderPath & "TEMP")
-        Dim ShellTempSource As Shell32.Folder = ShellTempFolder.NameSpace(OldFilePath)
+        Dim ShellFolderTemp As Shell32.Folder = ShellApplication.NameSpace(FolderPath & "TEMP")
+        Dim ShellTempSource As Shell32.Folder = ShellApplication.NameSpace(OldFilePath)
         ShellFolderTemp.CopyHere(ShellTempSource.Items(), 4)
         System.IO.Directory.CreateDirectory(FolderPath & "TEMP\assets")
         ' Overwrite is on, so asset files from source replace same-named entries from the jar.
@@ -85,8 +85,8 @@ Public Class Form1
         ' The archive was deleted above, so this recreates a file at that path before NameSpace
         ' reopens it as the copy target.
         Microsoft.VisualBasic.FileIO.FileSystem.WriteAllBytes(OldFilePath, bArray, False)
-        Dim shellFolderSource As Shell32.Folder = ShellTempFolder.NameSpace(FolderPath & "TEMP")
-        Dim ShellTargetSource As Shell32.Folder = ShellTempFolder.NameSpace(OldFilePath)
+        Dim shellFolderSource As Shell32.Folder = ShellApplication.NameSpace(FolderPath & "TEMP")
+        Dim ShellTargetSource As Shell32.Folder = ShellApplication.NameSpace(OldFilePath)
         ShellTargetSource.CopyHere(shellFolderSource.Items, 4)
         ' The shell fills the zip in the background, so wait until it holds every item of TEMP.
         Do While ShellTargetSource.Items().Count < shellFolderSource.Items().Count
