@@ -86,10 +86,10 @@ Public Class Form1
         ' reopens it as the copy target.
         Microsoft.VisualBasic.FileIO.FileSystem.WriteAllBytes(OldFilePath, bArray, False)
         Dim shellFolderSource As Shell32.Folder = ShellApplication.NameSpace(FolderPath & "TEMP")
-        Dim ShellTargetSource As Shell32.Folder = ShellApplication.NameSpace(OldFilePath)
-        ShellTargetSource.CopyHere(shellFolderSource.Items, 4)
+        Dim ShellTargetZip As Shell32.Folder = ShellApplication.NameSpace(OldFilePath)
+        ShellTargetZip.CopyHere(shellFolderSource.Items, 4)
         ' The shell fills the zip in the background, so wait until it holds every item of TEMP.
-        Do While ShellTargetSource.Items().Count < shellFolderSource.Items().Count
+        Do While ShellTargetZip.Items().Count < shellFolderSource.Items().Count
             Threading.Thread.Sleep(100)
         Loop
         Dim TempNewZipPath As New System.IO.DirectoryInfo(Path & "\build\libs\")
